@@ -103,8 +103,7 @@ Public Class Frm_Update
 
 
                         Me.Label2.Text = "Staff Setup is Updated. You may now Close this window."
-                        MsgBox("There was an error updating the Staff Setup files." & Chr(13) & _
-                               "Contact Staffnet Administrator and try again.", MsgBoxStyle.Information)
+                        MsgBox("Staff Setup is Updated.", MsgBoxStyle.Information)
                         Application.Exit()
 
                     Else
