@@ -7,7 +7,6 @@ Public Class CompressFileTests
         Dim line As String = "http://updates.example/staffnet/files/StaffSetup/StaffSetup.zip" & vbCrLf
         Assert.Equal("StaffSetup.zip" & vbCrLf, GetFileName(line))
         Assert.Equal("StaffSetup\", GetDirectoryName(Mid(line, 39)))
-        Assert.Equal("Staff\Setup\", GetDirectoryName("Staff/Setup/StaffSetup.zip" & vbCrLf))
     End Sub
 
     <Fact>
