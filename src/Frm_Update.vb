@@ -42,9 +42,12 @@ Public Class Frm_Update
             Dim lsResponse As String
             Dim lsFileName As String
             Dim fileDirectory As String
-            lsResponse = loResponseStream.ReadToEnd()
-            loResponseStream.Close()
-            loWebResponse.Close()
+            Try
+                lsResponse = loResponseStream.ReadToEnd()
+            Finally
+                loResponseStream.Close()
+                loWebResponse.Close()
+            End Try
             Me.Label2.Text = "Writing Staff Setup Files..."
             Application.DoEvents()
             lsFileName = GetFileName(lsResponse)
